@@ -30,10 +30,10 @@ Public Class Form1
         Motor = sr.ReadLine
         sr.Close()
         ' Any other line gives m=0, s=1, holding the hand straight up at (100,0).
-        If Motor.Equals("u") Then
+        If Motor = "u" Then
             m = 1
             s = 0
-        ElseIf Motor.Equals("d") Then
+        ElseIf Motor = "d" Then
             m = -1
             s = 0
         Else
