@@ -44,14 +44,14 @@ Public Class Form1
         ' t1 from 0 to 100 is one full turn, since t1*π/50 reaches 2π.
         For t1 = 0 To 100 Step 1
             g.Clear(Color.White)
-            g.FillEllipse(New SolidBrush(Color.Blue), 50, 50, 100, 100)
+            g.FillEllipse(Brushes.Blue, 50, 50, 100, 100)
 
             ' Hand runs from the centre (100,100) with length 100; at t1=25, m=1 gives x=200,
             ' y=100 (pointing right), and m=-1 gives x=0.
             x = 100 * (1 + m * System.Math.Sin(t1 * Math.PI / 50)) '回転の中心とイースト側に延ばす場合（マックス200）
             y = 100 * (1 - Math.Abs(m) * System.Math.Cos(t1 * Math.PI / 50) - s) 'サイン波（マックス土100）
 
-            g.DrawLine(New Pen(Color.Red), 100, 100, x, y)
+            g.DrawLine(Pens.Red, 100, 100, x, y)
 
             For t2 = 0 To 5000000
             Next
